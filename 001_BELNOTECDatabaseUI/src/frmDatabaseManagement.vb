@@ -92,7 +92,7 @@ Public Class frmDatabaseManagement
             ' Otherwise the caller must set ServerName, DBUser, DBPassword and
             ' WindowsAuthentication before the form loads.
             If Me.IsAppSeperate Then
-                Dim oDatabaseManage As BL.DatabaseManagement = New BL.DatabaseManagement
+                Dim oDatabaseManage As DatabaseManagement = New DatabaseManagement
                 ' If ConnectServer returns False, the fields stay unchanged and the list stays
                 ' empty.
                 If oDatabaseManage.ConnectServer(Me) Then
@@ -150,7 +150,7 @@ Public Class frmDatabaseManagement
     ''' </summary>
     Private Sub LoadDatabase()
         Dim oRow As DataRow
-        Dim oDatabaseManage As New DatabaseManagement(m_ServerName, m_DBUser, m_DBPassword, m_WindowsAuthentication)
+        Dim oDatabaseManage As New BL.DatabaseManagement(m_ServerName, m_DBUser, m_DBPassword, m_WindowsAuthentication)
         Dim odt As DataTable
         Dim tmpRow As DataRow
 

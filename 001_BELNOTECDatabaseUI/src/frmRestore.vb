@@ -86,7 +86,7 @@ Public Class frmRestore
             Return False
         End If
 
-        Dim objInfo As New DatabaseManagement(m_ServerName, m_DBUser, m_DBPassword, m_WindowsAuthentication)
+        Dim objInfo As New BL.DatabaseManagement(m_ServerName, m_DBUser, m_DBPassword, m_WindowsAuthentication)
         If objInfo.CheckExistDatabase(txtDatabaseName.Text.Trim) Then
             ShowExclamation("Tên dữ liệu kế toán đã tồn tại. Vui lòng đặt tên dữ liệu kế toán khác.")
             Return False
@@ -101,7 +101,7 @@ Public Class frmRestore
             Dim isOK As Boolean = True
             grdDetail.Focus()
             If ValidateDatabase() Then
-                Dim objInfo As New DatabaseManagement(m_ServerName, m_DBUser, m_DBPassword, m_WindowsAuthentication)
+                Dim objInfo As New BL.DatabaseManagement(m_ServerName, m_DBUser, m_DBPassword, m_WindowsAuthentication)
                 ' With no rows loaded from the backup file, nothing happens and the dialog stays
                 ' open without a message.
                 If grdDetail.RowCount > 0 Then
@@ -167,7 +167,7 @@ Public Class frmRestore
     End Sub
 
     Private Sub LoadBackUpFile()
-        Dim objInfo As New DatabaseManagement(m_ServerName, m_DBUser, m_DBPassword, m_WindowsAuthentication)
+        Dim objInfo As New BL.DatabaseManagement(m_ServerName, m_DBUser, m_DBPassword, m_WindowsAuthentication)
         Dim dt As New DataTable
         dt = objInfo.LoadBackupFile(txtFileName.Text.Trim)
         ' An empty result leaves the grid showing the previously loaded file.

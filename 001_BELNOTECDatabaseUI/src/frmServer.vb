@@ -28,7 +28,7 @@ Public Class frmServer
     Private Sub btnOK_Click(ByVal sender As System.Object, _
     ByVal e As System.EventArgs) Handles btnOK.Click
         Try
-            Dim dbmgr As DatabaseManagement = New DatabaseManagement(Me.cboServer.Text.Trim, _
+            Dim dbmgr As BL.DatabaseManagement = New BL.DatabaseManagement(Me.cboServer.Text.Trim, _
                                     Me.txtUserName.Text.Trim, Me.txtDBPassword.Text.Trim, Me.chkLoginMode.Checked)
 
             dbmgr.ConnectServer()
@@ -57,7 +57,7 @@ Public Class frmServer
             ' servers, the list stays empty and the next drop-down searches again.
             If Me.cboServer.Items.Count = 0 Then
                 Dim dt As DataTable = New DataTable
-                Dim dbmgr As DatabaseManagement = New DatabaseManagement
+                Dim dbmgr As BL.DatabaseManagement = New BL.DatabaseManagement
 
                 dt = dbmgr.ListServer(False)
                 With Me.cboServer
