@@ -62,9 +62,10 @@ class Catalogue(string dataFolder)
     public Dictionary<string, string> Load()
     {
         var databases = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
-        if (File.Exists(CatalogueFile))
-            foreach (var line in File.ReadAllLines(CatalogueFile).Where(line => line.Contains('\t')))
-                databases[line.Split('\t')[0]] = line.Split('\t')[1];
+        lock (this)
+            if (File.Exists(CatalogueFile))
+                foreach (var line in File.ReadAllLines(CatalogueFile).Where(line => line.Contains('\t')))
+                    databases[line.Split('\t')[0]] = line.Split('\t')[1];
         return databases;
     }
 
@@ -72,7 +73,7 @@ class Catalogue(string dataFolder)
 
     public string PathOf(string name)
     {
-        lock (this) return Load().TryGetValue(name, out var path) ? path : throw new SqlFault(911, $"Database '{name}' does not exist. Make sure that the name is entered correctly.");
+        return Load().TryGetValue(name, out var path) ? path : throw new SqlFault(911, $"Database '{name}' does not exist. Make sure that the name is entered correctly.");
     }
 
     public bool Exists(string name) => name.Equals(Master, StringComparison.OrdinalIgnoreCase) || Load().ContainsKey(name);
