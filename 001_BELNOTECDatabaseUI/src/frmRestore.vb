@@ -63,7 +63,7 @@ Public Class frmRestore
         ' Relies on the non-public field named rootFolder so browsing starts at the Programs
         ' folder; GetField returns Nothing if that field is absent.
         rootFolder = dlgVariable.GetField("rootFolder", BindingFlags.NonPublic Or BindingFlags.Instance)
-        rootFolder.SetValue(dlg, Environment.SpecialFolder.Programs)
+        If Environment.GetFolderPath(Environment.SpecialFolder.Programs) <> "" Then rootFolder.SetValue(dlg, Environment.SpecialFolder.Programs)
 
         ' Returns an empty string when the user cancels.
         If dlg.ShowDialog = Windows.Forms.DialogResult.OK Then
