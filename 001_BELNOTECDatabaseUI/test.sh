@@ -12,6 +12,6 @@ standin=$!
 trap 'kill $standin' EXIT
 for i in $(seq 100); do grep -q "Listening on" "$run/standin.log" && break; sleep 0.2; done
 export BELNOTEC_SERVER="127.0.0.1,$(sed -n 's/^Listening on 127.0.0.1:\([0-9]*\).*/\1/p' "$run/standin.log")" BELNOTEC_DATA="$run/data"
-# The runner sits beside the tests, so the program's folder (Application.StartupPath) is theirs.
+# The runner sits beside the tests, so the program's folder (Application.StartupPath) is theirs; settings go to $run.
 cp -r "${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/." tests/bin/Release/net48/
-xvfb-run -a mono tests/bin/Release/net48/xunit.console.exe tests/bin/Release/net48/BELNOTECDatabaseUI.Tests.dll
+HOME="$run" xvfb-run -a mono tests/bin/Release/net48/xunit.console.exe tests/bin/Release/net48/BELNOTECDatabaseUI.Tests.dll
