@@ -74,6 +74,7 @@ namespace VisualStudio.StandIns {
 			services[typeof(SComponentModel)] = Automation.Create<IComponentModel>((member, args) => member == "get_DefaultExportProvider" ? exports : null);
 			services[typeof(IUIService)] = Automation.Create<IUIService>((member, args) => member switch {
 				"GetDialogOwnerWindow" => MainWindow,
+				"get_Styles" => new System.Collections.Hashtable { { "DialogFont", Control.DefaultFont } },
 				_ => null
 			});
 		}
