@@ -23,7 +23,6 @@ namespace VisualStudio.StandIns {
 	/// </summary>
 	public class VisualStudio : Microsoft.VisualStudio.OLE.Interop.IServiceProvider, IServiceProvider {
 		readonly Dictionary<Type, object> services = new Dictionary<Type, object>();
-		readonly List<ProjectItem> projectItems = new List<ProjectItem>();
 		Form mainWindow;
 		public DTE DTE { get; }
 		public Project Project { get; }
@@ -34,34 +33,23 @@ namespace VisualStudio.StandIns {
 			var properties = new Dictionary<string, object> {
 				{ "TargetFrameworkMoniker", targetFrameworkMoniker },
 				{ "OutputFileName", Path.GetFileName(outputAssembly) },
-				{ "FullPath", Path.GetDirectoryName(Path.GetFullPath(projectFile)) + Path.DirectorySeparatorChar },
 			};
 			if(projectUrl != null)
 				properties.Add("ProjectUrl", projectUrl);
-			var items = Automation.Create<ProjectItems>((member, args) => member switch {
-				"AddFromFile" => AddProjectItem((string)args[0]),
-				"get_Count" => projectItems.Count,
-				"GetEnumerator" => projectItems.GetEnumerator(),
-				_ => null
-			});
+			var items = Automation.Create<ProjectItems>((member, args) => member == "AddFromFile" ? ProjectItem() : null);
 			Project = Automation.Create<Project>((member, args) => member switch {
-				"get_Name" => Path.GetFileNameWithoutExtension(projectFile),
-				"get_FullName" or "get_FileName" => Path.GetFullPath(projectFile),
+				"get_FullName" => Path.GetFullPath(projectFile),
 				"get_Properties" => PropertiesOf(properties),
 				"get_ProjectItems" => items,
-				"get_DTE" => DTE,
 				_ => null
 			});
 			var panes = new Dictionary<string, OutputWindowPane>();
-			var outputWindow = Automation.Create<OutputWindow>((member, args) => member switch {
-				"get_OutputWindowPanes" => Automation.Create<OutputWindowPanes>((paneMember, paneArgs) => paneMember switch {
-					"Item" => panes.TryGetValue((string)paneArgs[0], out var found) ? found : throw new ArgumentException("No pane " + paneArgs[0]),
-					"Add" => panes[(string)paneArgs[0]] = OutputPane((string)paneArgs[0]),
-					"GetEnumerator" => panes.Values.GetEnumerator(),
-					_ => null
-				}),
+			var outputWindowPanes = Automation.Create<OutputWindowPanes>((member, args) => member switch {
+				"Item" => panes.TryGetValue((string)args[0], out var found) ? found : throw new ArgumentException("No pane " + args[0]),
+				"Add" => panes[(string)args[0]] = OutputPane(),
 				_ => null
 			});
+			var outputWindow = Automation.Create<OutputWindow>((member, args) => member == "get_OutputWindowPanes" ? outputWindowPanes : null);
 			DTE = Automation.Create<DTE>((member, args) => member switch {
 				"get_ActiveSolutionProjects" => new object[] { Project },
 				"get_Windows" => Automation.Create<Windows>((windowsMember, windowsArgs) => windowsMember == "Item" && (string)windowsArgs[0] == Constants.vsWindowKindOutput ?
@@ -90,18 +78,11 @@ namespace VisualStudio.StandIns {
 				return mainWindow;
 			}
 		}
-		ProjectItem AddProjectItem(string path) {
-			ProjectItem item = Automation.Create<ProjectItem>((member, args) => member switch {
-				"get_Name" => Path.GetFileName(path),
-				"get_FileNames" => Path.GetFullPath(path),
-				"get_FileCount" => (short)1,
-				"get_ContainingProject" => Project,
-				"get_DTE" => DTE,
-				_ => null
-			});
-			projectItems.Add(item);
-			return item;
-		}
+		ProjectItem ProjectItem() => Automation.Create<ProjectItem>((member, args) => member switch {
+			"get_ContainingProject" => Project,
+			"get_DTE" => DTE,
+			_ => null
+		});
 		Properties PropertiesOf(Dictionary<string, object> values) {
 			Property PropertyOf(string name) => Automation.Create<Property>((member, args) => member switch {
 				"get_Name" => name,
@@ -110,15 +91,13 @@ namespace VisualStudio.StandIns {
 			});
 			return Automation.Create<Properties>((member, args) => member switch {
 				"Item" => values.ContainsKey((string)args[0]) ? PropertyOf((string)args[0]) : throw new ArgumentException("No property " + args[0]),
-				"get_Count" => values.Count,
 				"GetEnumerator" => values.Keys.Select(PropertyOf).ToList().GetEnumerator(),
 				_ => null
 			});
 		}
-		OutputWindowPane OutputPane(string name) => Automation.Create<OutputWindowPane>((member, args) => member switch {
-			"get_Name" => name,
+		OutputWindowPane OutputPane() => Automation.Create<OutputWindowPane>((member, args) => member switch {
 			"OutputString" => Output.Append((string)args[0]),
-			"Activate" or "Clear" => Output,
+			"Activate" => Output,
 			_ => null
 		});
 		public object GetService(Type serviceType) {
