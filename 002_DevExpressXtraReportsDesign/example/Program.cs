@@ -42,7 +42,8 @@ static class Program {
 			Console.WriteLine("The wizard was cancelled: no item added.");
 			return 1;
 		}
-		Console.Write(visualStudio.Output);
+		if(visualStudio.Output.Length > 0)
+			Console.Write("Output window:" + Environment.NewLine + visualStudio.Output);
 		return 0;
 	}
 	/// <summary>
