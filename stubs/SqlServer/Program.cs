@@ -449,7 +449,8 @@ class Session(Catalogue catalogue, TcpClient client)
         using var connection = new SqliteConnection(new SqliteConnectionStringBuilder { DataSource = path, Mode = SqliteOpenMode.ReadWrite, Pooling = false }.ToString());
         connection.Open();
         using var command = connection.CreateCommand();
-        command.CommandText = statement;
+        // T-SQL's N'...' literals are plain SQLite strings.
+        command.CommandText = Regex.Replace(statement, @"\bN('(?:[^']|'')*')|('(?:[^']|'')*')", "$1$2", RegexOptions.IgnoreCase);
         foreach (var parameter in parameters) command.Parameters.AddWithValue(parameter.Key, parameter.Value ?? DBNull.Value);
         using var reader = command.ExecuteReader();
         do
