@@ -10,6 +10,7 @@ using System.Linq;
 using System.Windows.Forms;
 using DevExpress.DataAccess.UI.Wizard;
 using DevExpress.DataAccess.UI.Wizard.Views;
+using DevExpress.DataAccess.Wizard.Services;
 using DevExpress.DataAccess.Wizard.Views;
 using DevExpress.Data.WizardFramework;
 using DevExpress.Design.Entity;
@@ -134,21 +135,26 @@ namespace DevExpress.XtraReports.UserDesigner {
 		}
 		/// <summary>
 		/// The registered wizard customization service may change the wizard's parts and create the
-		/// data source; otherwise the chosen type becomes the report's data source.
+		/// data source; otherwise the chosen connection or type becomes the report's data source.
 		/// </summary>
 		void RunDataSourceWizard() {
 			var container = new IntegrityContainer();
+			var storage = (IConnectionStorageService)host.GetService(typeof(IConnectionStorageService));
+			container.RegisterInstance(storage);
 			container.RegisterType<ISolutionTypesProvider, DTESolutionTypesProvider>();
+			container.RegisterType<IListPageView, ListPageView>();
 			container.RegisterType<IChooseObjectAssemblyPageView, ChooseObjectAssemblyPageView>();
 			container.RegisterType<IChooseObjectTypePageView, ChooseObjectTypePageView>();
 			container.RegisterType<IChooseEFContextPageView, ChooseEFContextPageView>();
 			var service = (IWizardCustomizationService)host.GetService(typeof(IWizardCustomizationService));
 			service?.CustomizeDataSourceWizard(new WizardCustomization<XtraReportModel>(container));
-			XtraReportModel model = WizardRunner.Run(container, typeof(ChooseObjectAssemblyPage<XtraReportModel>), new XtraReportModel(), "Data Source Wizard", null, FindForm());
+			// Without stored connections there is no database to choose: the object pages come first.
+			Type startPage = storage?.GetConnections().Any() == true ? typeof(ChooseDataSourceTypePage<XtraReportModel>) : typeof(ChooseObjectAssemblyPage<XtraReportModel>);
+			XtraReportModel model = WizardRunner.Run(container, startPage, new XtraReportModel(), "Data Source Wizard", null, FindForm());
 			if(model == null)
 				return;
 			if(service == null || !service.TryCreateDataSource(model, out object dataSource, out string dataMember))
-				dataSource = model.ObjectType;
+				dataSource = (object)model.DataConnection ?? model.ObjectType;
 			Report.DataSource = dataSource;
 			propertyGrid.Refresh();
 		}

@@ -9,6 +9,7 @@ using System.Reflection;
 using System.Windows.Forms;
 using DevExpress.Data.Entity;
 using DevExpress.Data.WizardFramework;
+using DevExpress.DataAccess.Sql;
 using DevExpress.DataAccess.UI.Wizard;
 using DevExpress.DataAccess.Wizard;
 using DevExpress.DataAccess.Wizard.Model;
@@ -163,6 +164,19 @@ namespace DevExpress.DataAccess.UI.Wizard {
 		public override void Begin() => View.Fill(solutionTypesProvider.GetTypes().Where(type => type.Assembly == Model.ObjectAssembly));
 		public override void Commit() => Model.ObjectType = (Type)View.Selected;
 	}
+	public class ChooseDataSourceTypePage<TModel> : WizardPageBase<IListPageView, TModel> where TModel : XtraReportModel {
+		public ChooseDataSourceTypePage(IListPageView view) : base(view) { }
+		public override void Begin() => View.Fill(new[] { "Object", "Database" });
+		public override Type GetNextPageType() => (string)View.Selected == "Database" ? typeof(ChooseConnectionPage<TModel>) : typeof(ChooseObjectAssemblyPage<TModel>);
+	}
+	public class ChooseConnectionPage<TModel> : WizardPageBase<IListPageView, TModel> where TModel : XtraReportModel {
+		readonly IConnectionStorageService connectionStorageService;
+		public ChooseConnectionPage(IListPageView view, IConnectionStorageService connectionStorageService) : base(view) {
+			this.connectionStorageService = connectionStorageService;
+		}
+		public override void Begin() => View.Fill(connectionStorageService.GetConnections().Select(connection => connection.Name));
+		public override void Commit() => Model.DataConnection = connectionStorageService.GetConnections().FirstOrDefault(connection => connection.Name == (string)View.Selected);
+	}
 }
 
 namespace DevExpress.DataAccess.Wizard {
@@ -189,7 +203,7 @@ namespace DevExpress.DataAccess.Wizard.Views {
 }
 
 namespace DevExpress.DataAccess.UI.Wizard.Views {
-	public class ListPageView : XtraUserControl {
+	public class ListPageView : XtraUserControl, IListPageView {
 		readonly ListBox list = new ListBox { DisplayMember = "FullName" };
 		protected readonly LayoutControlItem listItem;
 		public ListPageView() {
@@ -225,10 +239,12 @@ namespace DevExpress.XtraReports.Wizards {
 			ReportType = model.ReportType;
 			ObjectAssembly = model.ObjectAssembly;
 			ObjectType = model.ObjectType;
+			DataConnection = model.DataConnection;
 		}
 		public ReportType ReportType { get; set; }
 		public Assembly ObjectAssembly { get; set; }
 		public Type ObjectType { get; set; }
+		public SqlDataConnection DataConnection { get; set; }
 		public virtual object Clone() => new XtraReportModel(this);
 	}
 	public interface IWizardCustomizationService {
