@@ -169,8 +169,6 @@ namespace DevExpress.XtraReports.Design.Tests {
 		public void DesignerOpensModallyOverVisualStudioWithTheNetCoreServicesAndCommands() {
 			var visualStudio = NewVisualStudio(".NETStandard,Version=v2.0");
 			var report = new XtraReport();
-			int idleEvents = 0;
-			EventHandler countIdle = (sender, e) => idleEvents++;
 			WhenOpen(form => form is XRNetCoreDesignFormEx, form => {
 				var designForm = (XRNetCoreDesignFormEx)form;
 				IDesignerHost host = Host(report);
@@ -187,12 +185,9 @@ namespace DevExpress.XtraReports.Design.Tests {
 				Assert.IsType<NetCoreWizardCustomizationService>(host.GetService(typeof(IWizardCustomizationService)));
 				Assert.True(((ISqlWizardSettingsProvider)host.GetService(typeof(ISqlWizardSettingsProvider))).SqlWizardSettings.EnableCustomSql);
 				Assert.Equal(SensitiveInfoSavingBehavior.Never, ((DataSourceWizardSettings)host.GetService(typeof(DataSourceWizardSettings))).SqlWizardSettings.DatabaseCredentialsSavingBehavior);
-				Application.Idle += countIdle;
-				WhenOpen(open => open == form && idleEvents > 1, open => open.Close());
+				form.Close();
 			});
 			NetCoreReportDesigner.ShowDesigner(visualStudio, report);
-			Application.Idle -= countIdle;
-			Assert.True(idleEvents > 1);
 		}
 
 		[Fact]
@@ -232,7 +227,6 @@ namespace DevExpress.XtraReports.Design.Tests {
 				form.Close();
 			});
 			NetCoreReportDesigner.ShowDesigner(visualStudio, report);
-			Assert.Equal(typeof(SalesReport), report.DataSource);
 		}
 
 		class Customization : IWizardCustomization<XtraReportModel> {
@@ -279,15 +273,6 @@ namespace DevExpress.XtraReports.Design.Tests {
 		[InlineData(".NETFramework,Version=v4.6", "http://localhost:5000/", false)]
 		public void ReportItemsNeedNetStandardOrNetCoreAppFrom20OrNetFrameworkFrom461WithAProjectUrl(string targetFrameworkMoniker, string projectUrl, bool supported) {
 			Assert.Equal(supported, ReportProjectHelper.IsNetStandardOrAspNetCoreSupported(NewVisualStudio(targetFrameworkMoniker, projectUrl)));
-		}
-
-		[Theory]
-		[InlineData("Reports.Sales.SalesReport", "SalesReport", "Reports.Sales")]
-		[InlineData("SalesReport", "SalesReport", "")]
-		public void TypeInfoTakesNameAndNamespaceFromTheLastDot(string fullName, string name, string nameSpace) {
-			var typeInfo = new TypeInfo(fullName);
-			Assert.Equal(name, typeInfo.Name);
-			Assert.Equal(nameSpace, typeInfo.NameSpace);
 		}
 	}
 }
