@@ -75,7 +75,7 @@ Partial Class frmServer
         Me.txtUserName.Name = "txtUserName"
         Me.txtUserName.Size = New System.Drawing.Size(248, 20)
         Me.txtUserName.TabIndex = 3
-        Me.txtUserName.Text = "sa"
+        Me.txtUserName.Text = Global.BELNOTEC.Database.UI.My.MySettings.Default.DBUser
         Me.txtUserName.Visible = False
         '
         'txtDBPassword
@@ -85,7 +85,7 @@ Partial Class frmServer
         Me.txtDBPassword.PasswordChar = Global.Microsoft.VisualBasic.ChrW(42)
         Me.txtDBPassword.Size = New System.Drawing.Size(248, 20)
         Me.txtDBPassword.TabIndex = 5
-        Me.txtDBPassword.Text = "PASSWORD_PLACEHOLDER"
+        Me.txtDBPassword.Text = Global.BELNOTEC.Database.UI.My.MySettings.Default.DBPassword
         Me.txtDBPassword.Visible = False
         '
         'btnCancel

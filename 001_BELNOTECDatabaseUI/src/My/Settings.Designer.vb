@@ -43,6 +43,22 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute()>  _
+        Public ReadOnly Property DBUser() As String
+            Get
+                Return CType(Me("DBUser"),String)
+            End Get
+        End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute()>  _
+        Public ReadOnly Property DBPassword() As String
+            Get
+                Return CType(Me("DBPassword"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
