@@ -91,6 +91,7 @@ Public Class DatabaseManagement
         ' not the folderPath argument.
         If Not Directory.Exists(.txtPath.Text) Then
           CommonFunction.ShowExclamation("Đường dẫn thư mục không tồn tại.")
+          .Dispose()
           Return False
         ElseIf oDbManage.BackupDatabase(databaseName, .txtFileName.Text, .txtPath.Text) Then
           ' The folder is remembered only after a backup succeeds, in the per-user VB settings

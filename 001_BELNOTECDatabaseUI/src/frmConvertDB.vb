@@ -16,7 +16,7 @@ Public Class frmConvertDB
         Try
             With dlgOpenfile
                 .Filter = "sql files (*.sql)|*.sql|sys files (*.sys)|*.sys|All files (*.*)|*.*"
-                If (.ShowDialog() <> Windows.Forms.DialogResult.None) Then
+                If (.ShowDialog() = Windows.Forms.DialogResult.OK) Then
                     txtConvertfile.Text = .FileName
                 Else
                     txtConvertfile.Text = ""

@@ -315,6 +315,7 @@ Public Class frmDatabaseManagement
             Else
                 MessageBox.Show("Bạn phải chọn dữ liệu nâng cấp.")
             End If
+            frmConvert.Dispose()
 
         Catch ex As Exception
             CommonFunction.ShowExceptionMessage(ex)

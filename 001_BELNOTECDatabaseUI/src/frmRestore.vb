@@ -170,8 +170,7 @@ Public Class frmRestore
         Dim objInfo As New BL.DatabaseManagement(m_ServerName, m_DBUser, m_DBPassword, m_WindowsAuthentication)
         Dim dt As New DataTable
         dt = objInfo.LoadBackupFile(txtFileName.Text.Trim)
-        ' An empty result leaves the grid showing the previously loaded file.
-        If dt.Rows.Count > 0 Then grdDetail.DataSource = dt
+        grdDetail.DataSource = dt
     End Sub
 
 End Class
