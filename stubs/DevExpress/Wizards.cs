@@ -264,13 +264,14 @@ namespace DevExpress.XtraReports.Wizards.Native {
 			this.owner = owner;
 		}
 		/// <summary>
-		/// The client registers the wizard's parts, then the customization may change them.
+		/// The client registers the wizard's parts, then the customization may change them; a
+		/// finished wizard gives a clone of the model it worked on.
 		/// </summary>
 		public TModel Run(XtraReportWizardClient<TModel> client, Action<IWizardCustomization<TModel>> customize) {
 			var container = new IntegrityContainer();
 			client.RegisterDependencies(container);
 			customize(new WizardCustomization<TModel>(container));
-			return WizardRunner.Run(container, startPage, new TModel(), "Report Wizard", lookAndFeel, owner);
+			return (TModel)WizardRunner.Run(container, startPage, new TModel(), "Report Wizard", lookAndFeel, owner)?.Clone();
 		}
 	}
 	public class XtraReportWizardClient<TModel> where TModel : XtraReportModel {
