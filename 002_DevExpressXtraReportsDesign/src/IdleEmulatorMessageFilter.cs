@@ -12,10 +12,10 @@ namespace DevExpress.XtraReports.Design {
 		bool messageProcessed;
 		readonly Control c;
 		public IdleEmulatorMessageFilter(Control c) {
+			this.c = c;
 			this.timer = new System.Threading.Timer(OnTimer);
 			ChangeTimer(10);
 			this.messageProcessed = false;
-			this.c = c;
 		}
 		void OnTimer(object state) {
 			if(messageProcessed) {

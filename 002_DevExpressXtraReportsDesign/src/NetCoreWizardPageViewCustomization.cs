@@ -34,7 +34,7 @@ namespace DevExpress.XtraReports.Design {
 				TextVisible = false
 			};
 			// Moves the new item into the layout directly below the target item.
-			new LayoutItemDragController(messageLayoutControlItem, layoutItem, MoveType.Toggle, InsertLocation.After, LayoutType.Vertical).DragWildItem();
+			new LayoutItemDragController(messageLayoutControlItem, layoutItem, MoveType.Inside, InsertLocation.After, LayoutType.Vertical).DragWildItem();
 		}
 		static Image GetWarningImage(UserLookAndFeel lookAndFeel) {
 			var loadingStream = typeof(NetCoreWizardPageViewCustomization);

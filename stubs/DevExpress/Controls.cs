@@ -103,7 +103,7 @@ namespace DevExpress.XtraLayout {
 }
 
 namespace DevExpress.XtraLayout.Utils {
-	public enum MoveType { Toggle }
+	public enum MoveType { Inside }
 	public enum InsertLocation { After }
 	public enum LayoutType { Vertical }
 }

@@ -25,10 +25,11 @@ namespace DevExpress.XtraReports.Design.Wizard {
 			: base(model) { }
 
 		/// <summary>
-		/// Returns the derived type, so clones stay usable where a VSXtraReportModel is expected.
+		/// Returns the derived type with its BaseReportType, so clones stay usable where a
+		/// VSXtraReportModel is expected.
 		/// </summary>
 		public override object Clone() {
-			return new VSXtraReportModel(this);
+			return new VSXtraReportModel(this) { BaseReportType = BaseReportType };
 		}
 	}
 
