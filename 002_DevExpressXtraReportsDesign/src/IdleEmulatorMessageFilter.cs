@@ -10,9 +10,9 @@ namespace DevExpress.XtraReports.Design {
 	class IdleEmulatorMessageFilter : IMessageFilter, IDisposable {
 		System.Threading.Timer timer;
 		bool messageProcessed;
-		readonly Control c;
-		public IdleEmulatorMessageFilter(Control c) {
-			this.c = c;
+		readonly Control control;
+		public IdleEmulatorMessageFilter(Control control) {
+			this.control = control;
 			this.timer = new System.Threading.Timer(OnTimer);
 			ChangeTimer(10);
 			this.messageProcessed = false;
@@ -24,8 +24,8 @@ namespace DevExpress.XtraReports.Design {
 				return;
 			}
 			// BeginInvoke needs a window handle. Without one, the tick only slows the timer.
-			if(c.IsHandleCreated)
-				c.BeginInvoke(new Action(() => { Application.RaiseIdle(EventArgs.Empty); }));
+			if(control.IsHandleCreated)
+				control.BeginInvoke(new Action(() => { Application.RaiseIdle(EventArgs.Empty); }));
 			ChangeTimer(500);
 		}
 		public bool PreFilterMessage(ref Message m) {

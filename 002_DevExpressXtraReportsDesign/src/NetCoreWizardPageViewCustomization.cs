@@ -37,11 +37,11 @@ namespace DevExpress.XtraReports.Design {
 			new LayoutItemDragController(messageLayoutControlItem, layoutItem, MoveType.Inside, InsertLocation.After, LayoutType.Vertical).DragWildItem();
 		}
 		static Image GetWarningImage(UserLookAndFeel lookAndFeel) {
-			var loadingStream = typeof(NetCoreWizardPageViewCustomization);
+			var resourceType = typeof(NetCoreWizardPageViewCustomization);
 			// The image is rendered at the SVG's own width and height, using the current look and
 			// feel.
-			using(Stream loadingSvg = loadingStream.Assembly.GetManifestResourceStream(loadingStream, "NetCore.Resources.Warning.svg")) {
-				var svgImage = SvgImage.FromStream(loadingSvg);
+			using(Stream svgStream = resourceType.Assembly.GetManifestResourceStream(resourceType, "NetCore.Resources.Warning.svg")) {
+				var svgImage = SvgImage.FromStream(svgStream);
 				return ImageHelper.CreateImageFromSvgImage(svgImage, new System.Drawing.Size((int)svgImage.Width, (int)svgImage.Height), lookAndFeel);
 			}
 		}

@@ -50,8 +50,8 @@ namespace DevExpress.XtraReports.Design {
 			// The 2.0 minimum applies to both identifiers, so ".NETCoreApp" 1.1 returns false.
 			return targetFramework != null && (targetFramework.Identifier == ".NETStandard" || IsNetCoreAppSupported(targetFramework)) && targetFramework.Version >= new Version(2, 0);
 		}
-		static bool IsNetCoreAppSupported(FrameworkName tagetFramework) {
-			return tagetFramework.Identifier == ".NETCoreApp";
+		static bool IsNetCoreAppSupported(FrameworkName targetFramework) {
+			return targetFramework.Identifier == ".NETCoreApp";
 		}
 		static bool IsAspNetCoreProject(Project project) {
 			string projectUrl;

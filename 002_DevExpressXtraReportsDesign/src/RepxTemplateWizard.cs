@@ -43,11 +43,11 @@ namespace DevExpress.XtraReports.Design {
 			// Validation runs first and throws WizardCancelledException for an unsupported
 			// project, so in that case no installer is obtained.
 			ValidateProject(serviceProvider);
-			var compositionService = serviceProvider.GetService(typeof(Microsoft.VisualStudio.ComponentModelHost.SComponentModel)) as Microsoft.VisualStudio.ComponentModelHost.IComponentModel;
+			var componentModel = serviceProvider.GetService(typeof(Microsoft.VisualStudio.ComponentModelHost.SComponentModel)) as Microsoft.VisualStudio.ComponentModelHost.IComponentModel;
 			// Without the component model service the installer stays null, and
 			// ProjectItemFinishedGenerating then skips package installation.
-			if(compositionService != null) {
-				this.vsPackageInstaller = new DevExpress.XtraReports.Design.NuGet.VsPackageInstallerInterfaceAcessor(compositionService.DefaultExportProvider.GetExportedValue<global::NuGet.VisualStudio.IVsPackageInstaller>());
+			if(componentModel != null) {
+				this.vsPackageInstaller = new DevExpress.XtraReports.Design.NuGet.VsPackageInstallerInterfaceAcessor(componentModel.DefaultExportProvider.GetExportedValue<global::NuGet.VisualStudio.IVsPackageInstaller>());
 			}
 		}
 		public bool ShouldAddProjectItem(string filePath) {

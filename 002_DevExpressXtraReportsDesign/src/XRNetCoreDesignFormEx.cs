@@ -73,13 +73,13 @@ namespace DevExpress.XtraReports.Design {
 			designerHost.AddService(typeof(DevExpress.DataAccess.Wizard.Services.IConnectionStorageService), new NetCoreConnectionStorageService(serviceProvider));
 		}
 		void DesignPanel_DesignerHostLoaded(object sender, DesignerLoadedEventArgs e) {
-			var ts = DevExpress.Data.Utils.ServiceProviderExtensions.GetService<IToolboxService>(e.DesignerHost);
-			if(ts == null)
+			var toolboxService = DevExpress.Data.Utils.ServiceProviderExtensions.GetService<IToolboxService>(e.DesignerHost);
+			if(toolboxService == null)
 				return;
 			// The rich text control is removed from the toolbox when it is present.
-			ToolboxItem xrRichTextToolboxItem = ts.GetToolboxItems().Cast<ToolboxItem>().FirstOrDefault((item) => item.TypeName == typeof(XRRichText).FullName);
+			ToolboxItem xrRichTextToolboxItem = toolboxService.GetToolboxItems().Cast<ToolboxItem>().FirstOrDefault((item) => item.TypeName == typeof(XRRichText).FullName);
 			if(xrRichTextToolboxItem != null)
-				ts.RemoveToolboxItem(xrRichTextToolboxItem);
+				toolboxService.RemoveToolboxItem(xrRichTextToolboxItem);
 			// Loads the project's types before the wizard customization service is created,
 			// because that service loads the project assembly by name.
 			ForceLoadActiveProjectAssemblyIntoAppDomain();

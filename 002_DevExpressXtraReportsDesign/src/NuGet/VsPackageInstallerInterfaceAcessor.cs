@@ -11,8 +11,8 @@ namespace DevExpress.XtraReports.Design.NuGet {
 	class VsPackageInstallerInterfaceAcessor : InterfaceAcessor, IVsPackageInstaller {
 		public VsPackageInstallerInterfaceAcessor(IVsPackageInstaller instance) : base(instance, typeof(IVsPackageInstaller).FullName) { }
 		public void InstallPackage(string source, Project project, string packageId, string version, bool ignoreDependencies) {
-			var paramTitles = new Type[] { typeof(string), typeof(Project), typeof(string), typeof(string), typeof(bool) };
-			InvokeMethod("InstallPackage", paramTitles, new object[] { source, project, packageId, version, ignoreDependencies });
+			var parameterTypes = new Type[] { typeof(string), typeof(Project), typeof(string), typeof(string), typeof(bool) };
+			InvokeMethod("InstallPackage", parameterTypes, new object[] { source, project, packageId, version, ignoreDependencies });
 		}
 	}
 }
