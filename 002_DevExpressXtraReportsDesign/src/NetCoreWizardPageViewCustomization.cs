@@ -15,11 +15,11 @@ namespace DevExpress.XtraReports.Design {
 		/// is added at once. Otherwise it waits for Load.
 		/// </summary>
 		public static void AddWarning(LayoutControlItem layoutItem, string message, XtraUserControl owner) {
-			if(((System.Windows.Forms.UserControl)owner).IsHandleCreated) {
+			if(owner.IsHandleCreated) {
 				AddWarning(layoutItem, message, owner.LookAndFeel);
 				return;
 			}
-			((System.Windows.Forms.UserControl)owner).Load += (_, e) => AddWarning(layoutItem, message, owner.LookAndFeel);
+			owner.Load += (_, e) => AddWarning(layoutItem, message, owner.LookAndFeel);
 		}
 		
 		static void AddWarning(LayoutControlItem layoutItem, string message, UserLookAndFeel lookAndFeel) {

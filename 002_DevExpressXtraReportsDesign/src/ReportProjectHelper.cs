@@ -9,7 +9,7 @@ namespace DevExpress.XtraReports.Design {
 	class ReportProjectHelper {
 		public static Project GetActiveProject(DTE dte) {
 			// Only the first selected project counts. A null or empty selection gives null.
-			object[] activeSolutionProjects = ((_DTE)dte).ActiveSolutionProjects as object[];
+			object[] activeSolutionProjects = dte.ActiveSolutionProjects as object[];
 			if (activeSolutionProjects == null || activeSolutionProjects.Length <= 0)
 				return null;
 			return activeSolutionProjects[0] as Project;

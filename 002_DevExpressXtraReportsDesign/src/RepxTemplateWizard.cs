@@ -80,8 +80,7 @@ namespace DevExpress.XtraReports.Design {
 		public void RunFinished() {
 		}
 		void ValidateProject(IServiceProvider serviceProvider) {
-			bool netStandard20 = ReportProjectHelper.IsNetStandardOrAspNetCoreSupported(serviceProvider);
-			if(netStandard20)
+			if(ReportProjectHelper.IsNetStandardOrAspNetCoreSupported(serviceProvider))
 				return;
 			ReportTemplateWizard.ShowMessage(serviceProvider, this, string.Format("A report class cannot be added because the current project targets an inappropriate framework.\r\nTry using the '{0}' template instead.", "DevExpress v18.1 Report Wizard (.NET Framework)"), MessageBoxIcon.Exclamation);
 			// Throwing this exception stops the template from adding the item.

@@ -119,7 +119,7 @@ namespace DevExpress.XtraReports.Design {
 		/// </summary>
 		static void ForceLoadActiveProjectAssemblyIntoAppDomain() {
 			try {
-				((SolutionTypesProviderBase)new DevExpress.Design.Entity.DTESolutionTypesProvider()).GetTypes().ToList();
+				new DevExpress.Design.Entity.DTESolutionTypesProvider().GetTypes().ToList();
 			} catch { }
 		}
 	}

@@ -31,7 +31,7 @@ namespace DevExpress.XtraReports.Design.Tests {
 		/// wizard's services.
 		/// </summary>
 		protected override void OnCustomize(IWizardCustomization<VSXtraReportModel> customization) {
-			callback((IServiceProvider)new WizardCustomizationToServiceProvider<VSXtraReportModel>(customization));
+			callback(new WizardCustomizationToServiceProvider<VSXtraReportModel>(customization));
 		}
 	}
 	class WizardCustomizationToServiceProvider<T> : IServiceProvider where T : IWizardModel {

@@ -97,7 +97,7 @@ namespace DevExpress.XtraReports.Design.Wizard {
 
 		protected override void AddGalleryItems(System.Collections.Generic.IList<DevExpress.XtraBars.Ribbon.GalleryItem> list) {
 			base.AddGalleryItems(list);
-			AddItem(list, "Inherited Report", GetSvgImage("InheritedReport.svg"), Tag = ReportType.InheritedReport);
+			AddItem(list, "Inherited Report", GetSvgImage("InheritedReport.svg"), ReportType.InheritedReport);
 			reportTypeGallery.Gallery.ItemImagePadding = new DevExpress.Skins.SkinPaddingEdges() { Bottom = 12, Left = 0, Right = 0, Top = 6 };
 		}
 	}
