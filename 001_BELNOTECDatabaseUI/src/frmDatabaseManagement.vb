@@ -73,7 +73,7 @@ Public Class frmDatabaseManagement
 #End Region
 
 #Region " Procedure Events "
-    Private Sub BarManager_ItemClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles tbrMain.ItemClicked
+    Private Sub tbrMain_ItemClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.ToolStripItemClickedEventArgs) Handles tbrMain.ItemClicked
         Try
             ' Actions are dispatched by the button's Name, so renaming a toolbar button in the
             ' designer silently disables its action.
@@ -132,7 +132,7 @@ Public Class frmDatabaseManagement
             Case "mnuClose"
                 oSender.Close()
             Case "mnuAttach"
-                Call AttackDatabase()
+                Call AttachDatabase()
             Case "mnuDetach"
                 Call DetachDatabase()
             Case "mnuDelete"
@@ -237,7 +237,7 @@ Public Class frmDatabaseManagement
         End Try
     End Sub
 
-    Private Sub AttackDatabase()
+    Private Sub AttachDatabase()
         Dim oDatabaseManagement As New DatabaseManagement
 
         Dim oDatasource As DatabaseManagement

@@ -18,7 +18,7 @@ Public Class frmRestore
             m_WindowsAuthentication = value
         End Set
     End Property
-    'Sever Name
+    'Server Name
     Public Property ServerName() As String
         Get
             Return m_ServerName
@@ -58,11 +58,11 @@ Public Class frmRestore
     Public Shared Function GetNetworkFolders() As String
         Dim rootFolder As FieldInfo
         Dim dlg As New FolderBrowserDialog
-        Dim dlgVariable As Type = dlg.GetType
+        Dim dlgType As Type = dlg.GetType
 
         ' Relies on the non-public field named rootFolder so browsing starts at the Programs
         ' folder; GetField returns Nothing if that field is absent.
-        rootFolder = dlgVariable.GetField("rootFolder", BindingFlags.NonPublic Or BindingFlags.Instance)
+        rootFolder = dlgType.GetField("rootFolder", BindingFlags.NonPublic Or BindingFlags.Instance)
         If Environment.GetFolderPath(Environment.SpecialFolder.Programs) <> "" Then rootFolder.SetValue(dlg, Environment.SpecialFolder.Programs)
 
         ' Returns an empty string when the user cancels.
@@ -134,7 +134,7 @@ Public Class frmRestore
         End Try
     End Sub
 
-    Private Sub btnFileName_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelect.Click
+    Private Sub btnSelect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelect.Click
         Try
             With OpenFileDialog
                 'KHOI TAO CAC THAM SO CAN THIET
