@@ -12,7 +12,6 @@ Public Class frmConvertDB
     ''' Chọn file
     ''' </summary>
     Private Sub btnSelect_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnSelect.Click
-        Dim strFilter = ""
         Try
             With dlgOpenfile
                 .Filter = "sql files (*.sql)|*.sql|sys files (*.sys)|*.sys|All files (*.*)|*.*"

@@ -154,7 +154,6 @@ Public Class frmDatabaseManagement
         Dim odt As DataTable
         Dim tmpRow As DataRow
 
-        odt = New DataTable
         odt = oDatabaseManage.LoadDatabaseList
         ' Cleared first, because this runs again after each restore, attach, detach or delete, and
         ' rows would otherwise be duplicated.
@@ -177,7 +176,6 @@ Public Class frmDatabaseManagement
         Dim oRow As DataRow
         Dim oDatabase As DatabaseManagement = New DatabaseManagement
         Dim strDatabase As String
-        Dim oDatasource As DatabaseManagement
 
         ' Current is Nothing when the list is empty, and the backup is then skipped without any
         ' message.
@@ -187,10 +185,7 @@ Public Class frmDatabaseManagement
             ' to False.
             strDatabase = oRow("DatabaseName")
 
-            ' oDatasource refers to the same object as oDatabase, so the settings made through it
-            ' configure oDatabase.
-            oDatasource = oDatabase
-            With oDatasource
+            With oDatabase
                 .ServerName = m_ServerName
                 .DBUser = m_DBUser
                 .DBPassword = m_DBPassword
@@ -214,9 +209,7 @@ Public Class frmDatabaseManagement
     Private Sub RestoreDatabase()
         Dim oDatabaseManagement As New DatabaseManagement
 
-        Dim oDatasource As DatabaseManagement
-        oDatasource = oDatabaseManagement
-        With oDatasource
+        With oDatabaseManagement
             .ServerName = m_ServerName
             .DBUser = m_DBUser
             .DBPassword = m_DBPassword
@@ -240,9 +233,7 @@ Public Class frmDatabaseManagement
     Private Sub AttachDatabase()
         Dim oDatabaseManagement As New DatabaseManagement
 
-        Dim oDatasource As DatabaseManagement
-        oDatasource = oDatabaseManagement
-        With oDatasource
+        With oDatabaseManagement
             .ServerName = m_ServerName
             .DBUser = m_DBUser
             .DBPassword = m_DBPassword
@@ -289,9 +280,7 @@ Public Class frmDatabaseManagement
                             ' message.
                             If tmpfile <> "" Then
                                 Dim oDatabase As DatabaseManagement = New DatabaseManagement
-                                Dim oDatasource As DatabaseManagement
-                                oDatasource = oDatabase
-                                With oDatasource
+                                With oDatabase
                                     .ServerName = m_ServerName
                                     .DBUser = m_DBUser
                                     .DBPassword = m_DBPassword
@@ -330,14 +319,12 @@ Public Class frmDatabaseManagement
         Dim oRow As DataRow
         Dim oDatabase As DatabaseManagement = New DatabaseManagement
         Dim strDatabase As String
-        Dim oDatasource As DatabaseManagement
 
         If Not (bsDatabaseList.Current Is Nothing) Then
             oRow = CType(bsDatabaseList.Current, DataRowView).Row
             strDatabase = oRow("DatabaseName")
 
-            oDatasource = oDatabase
-            With oDatasource
+            With oDatabase
                 .ServerName = m_ServerName
                 .DBUser = m_DBUser
                 .DBPassword = m_DBPassword
@@ -371,14 +358,12 @@ Public Class frmDatabaseManagement
         Dim oRow As DataRow
         Dim oDatabase As DatabaseManagement = New DatabaseManagement
         Dim strDatabase As String
-        Dim oDatasource As DatabaseManagement
 
         If Not (bsDatabaseList.Current Is Nothing) Then
             oRow = CType(bsDatabaseList.Current, DataRowView).Row
             strDatabase = oRow("DatabaseName")
 
-            oDatasource = oDatabase
-            With oDatasource
+            With oDatabase
                 .ServerName = m_ServerName
                 .DBUser = m_DBUser
                 .DBPassword = m_DBPassword

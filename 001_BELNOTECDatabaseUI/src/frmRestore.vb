@@ -98,7 +98,6 @@ Public Class frmRestore
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         Try
             Me.Cursor = Cursors.WaitCursor
-            Dim isOK As Boolean = True
             grdDetail.Focus()
             If ValidateDatabase() Then
                 Dim objInfo As New BL.DatabaseManagement(m_ServerName, m_DBUser, m_DBPassword, m_WindowsAuthentication)
@@ -168,8 +167,7 @@ Public Class frmRestore
 
     Private Sub LoadBackUpFile()
         Dim objInfo As New BL.DatabaseManagement(m_ServerName, m_DBUser, m_DBPassword, m_WindowsAuthentication)
-        Dim dt As New DataTable
-        dt = objInfo.LoadBackupFile(txtFileName.Text.Trim)
+        Dim dt As DataTable = objInfo.LoadBackupFile(txtFileName.Text.Trim)
         grdDetail.DataSource = dt
     End Sub
 

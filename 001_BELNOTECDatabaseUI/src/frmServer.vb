@@ -56,10 +56,9 @@ Public Class frmServer
             ' The server list is fetched only on the first drop-down. If the search finds no
             ' servers, the list stays empty and the next drop-down searches again.
             If Me.cboServer.Items.Count = 0 Then
-                Dim dt As DataTable = New DataTable
                 Dim dbmgr As BL.DatabaseManagement = New BL.DatabaseManagement
 
-                dt = dbmgr.ListServer(False)
+                Dim dt As DataTable = dbmgr.ListServer(False)
                 With Me.cboServer
                     .Items.Clear()
                     For Each dr As DataRow In dt.Rows
